@@ -33,7 +33,7 @@ Public Class FirkantQueue
             objBrush = New SolidBrush(objFirkant.FargeFyll)
             ' Width units scale by Owner.Width/40, so a 240 px owner gives 6 px per unit and 5
             ' units fill 30 px.
-            g.FillRectangle(objBrush, objFirkant.X, objFirkant.Y, objFirkant.Width * (Owner.Width / 40), objFirkant.Height)
+            g.FillRectangle(objBrush, objFirkant.X, objFirkant.Y, CSng(objFirkant.Width * (Owner.Width / 40)), objFirkant.Height)
         Next
     End Sub
 

@@ -373,7 +373,7 @@ Partial Class HovedForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
-        Me.ClientSize = New System.Drawing.Size(1136, 268)
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Controls.Add(Me.pnlTekstboks)
         Me.Controls.Add(Me.pnlInput)
         Me.Controls.Add(Me.picTermVindu)

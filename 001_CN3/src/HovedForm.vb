@@ -478,6 +478,80 @@ Public Class HovedForm
         bConnected = False
     End Sub
 
+    ''' <summary>
+    ''' Raised on a socket thread; the data is handed to the form's thread and added to buffer.
+    ''' Each whole frame, Chr(2) fields separated by ";" Chr(3), runs the method for its field 0;
+    ''' a part frame waits in buffer for the next read.
+    ''' </summary>
+    Private Sub sock_ReceivedSDdata(ByVal obj As Object, ByVal e As DataReceivedEventArgs)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MotattDataEventHandler(AddressOf sock_ReceivedSDdata), obj, e)
+            Exit Sub
+        End If
+
+        buffer = buffer & e.Message
+        Dim slutt As Integer = buffer.IndexOf(Chr(3))
+        Do While slutt >= 0
+            Dim start As Integer = buffer.LastIndexOf(Chr(2), slutt)
+            If start >= 0 Then
+                UtforKommando(buffer.Substring(start + 1, slutt - start - 1).Split(";"c))
+            End If
+            buffer = buffer.Substring(slutt + 1)
+            slutt = buffer.IndexOf(Chr(3))
+        Loop
+    End Sub
+
+    Private Sub UtforKommando(ByVal felt() As String)
+        LastMessage = Date.Now
+        args = New ArrayEventArgs(felt)
+        Try
+            Select Case felt(0)
+                Case "C"
+                    tekst.Clear()
+                    firkant.Clear()
+                    Linje.Clear()
+                    picTermVindu.Refresh()
+                Case "T"
+                    tekst.Add(felt)
+                    SkrivTekst()
+                Case "F"
+                    firkant.Add(felt)
+                    TegnFirkant()
+                Case "H"
+                    Linje.Add(felt, LinjeType.Horisontal)
+                    picTermVindu.Refresh()
+                Case "V"
+                    Linje.Add(felt, LinjeType.Vertikal)
+                    picTermVindu.Refresh()
+                Case "R"
+                    ColorLine(felt(1), felt(2))
+                    picTermVindu.Refresh()
+                Case "B"
+                    SettBakgrunnsFarge()
+                Case "K"
+                    SettFunksjonsknapp()
+                Case "I"
+                    VisInputBoks()
+                Case "X"
+                    VisTekstBoks()
+                Case "L"
+                    ' A bare "L" plays the default preset, as "L;" does.
+                    If felt.Length = 1 Then ReDim Preserve felt(1)
+                    SpillLydSignal(felt)
+                Case "KLOKKE"
+                    SettKlokke(felt)
+                Case "DATO"
+                    SetDato(felt)
+                Case "SYN"
+                    DoSyn = True
+                Case "HEAD"
+                    SessionId = New Guid(felt(1))
+            End Select
+        Catch ex As Exception
+            LoggFeilmelding("UtforKommando", ex.Message)
+        End Try
+    End Sub
+
     Private Sub ColorLine(ByVal index As Integer, ByVal color As String)
         Dim fNewArray(10) As String
         fNewArray(1) = "0"

@@ -34,7 +34,7 @@ Public Class TekstObject
         m_FontColor = Cn3Button.GetColor(m_Arr(5))
 
         ' With no x the text is centred, and X stays 0.
-        If m_Arr(6) Is Nothing Then
+        If String.IsNullOrEmpty(m_Arr(6)) Then
             cent = True
         Else
             m_LocX = CInt(m_Arr(6))

@@ -175,6 +175,10 @@ Module modGeneral
 
     Public Function LoggDebug(ByVal tekst As String) As Boolean
         Try
+            Dim writer As New System.IO.StreamWriter("Flash File Store\debug_" & Now.ToString("yyyyMMdd") & ".txt", True)
+            writer.WriteLine(Now.ToString("HH:mm:ss") + vbTab + tekst)
+            writer.Close()
+
         Catch ex As Exception
             'DO NOTHING (Finally)
         End Try
