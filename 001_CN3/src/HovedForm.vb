@@ -140,8 +140,8 @@ Public Class HovedForm
                 r.WriteLine(txtPort.Text.Trim)
                 r.WriteLine(txtId.Text.Trim)
                 r.Flush()
-                fs.Close()
                 r.Close()
+                fs.Close()
 
                 ' The old address is kept before HentOppsett reloads the settings. Only an IP
                 ' change drops the socket, and it is set to Nothing so the next tmrTilkoblet tick
