@@ -25,12 +25,7 @@ Public Class LinkTests
     End Function
 
     Private Function Tegnet(ByVal omraade As Rectangle, ByVal farge As Color) As Boolean
-        Dim frist As Date = Date.Now.AddSeconds(3)
-        Do Until Antall(t.Bilde(), omraade, farge) > 0
-            If Date.Now > frist Then Return False
-            Thread.Sleep(50)
-        Loop
-        Return True
+        Return t.VentTil(Function() Antall(t.Bilde(), omraade, farge) > 0)
     End Function
 
     <Fact>
