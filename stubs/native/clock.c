@@ -1,6 +1,7 @@
 /* Stand-in for the handheld's clock in Windows CE's CoreDll.dll (built as libCoreDll.so for Time):
  * only GetSystemTime and SetSystemTime. Setting never touches this machine's clock: the process
- * keeps its difference from this machine's UTC time, and prints the time it now holds. */
+ * keeps its difference from this machine's UTC time, and prints the time it now holds. As on the
+ * handheld, a time with a field out of range (an hour of -1, say) sets nothing and answers 0. */
 #include <stdint.h>
 #include <stdio.h>
 #include <time.h>
@@ -45,6 +46,11 @@ uint32_t SetSystemTime(const systemtime *st)
     char text[32];
     time_t seconds;
 
+    /* timegm carries a field out of range into the next; then it was not a valid time */
+    if (tm.tm_year != st->year - 1900 || tm.tm_mon != st->month - 1 || tm.tm_mday != st->day ||
+        tm.tm_hour != st->hour || tm.tm_min != st->minute || tm.tm_sec != st->second ||
+        st->milliseconds < 0 || st->milliseconds > 999)
+        return 0;
     offset_ms = wanted - utc_ms();
     seconds = (time_t)(wanted / 1000);
     strftime(text, sizeof text, "%Y-%m-%d %H:%M:%S", gmtime_r(&seconds, &tm));

@@ -1,5 +1,7 @@
 /* Stand-in for Windows CE's icmp.dll (built as libicmp.so and libICMP.so for PingIP): only
- * IcmpCreateFile and IcmpSendEcho, which send a real ICMP echo through a raw socket (root). */
+ * IcmpCreateFile, IcmpSendEcho and IcmpCloseHandle. The handle is a raw socket (root), open until
+ * it is closed; each echo is a real ICMP echo through it. An echo that cannot be sent answers 0
+ * and leaves the reply as it was, which the caller may not read then. */
 #include <arpa/inet.h>
 #include <netinet/ip.h>
 #include <netinet/ip_icmp.h>
@@ -12,7 +14,6 @@
 
 #define IP_SUCCESS 0
 #define IP_REQ_TIMED_OUT 11010
-#define IP_GENERAL_FAILURE 11050
 
 typedef struct {
     uint8_t ttl, tos, flags;
@@ -49,10 +50,15 @@ static uint16_t checksum(const uint8_t *data, int len)
     return (uint16_t)~sum;
 }
 
-/* Each echo opens its own socket, so the handle only has to be valid. */
+/* -1, INVALID_HANDLE_VALUE, when the socket cannot be opened. */
 int IcmpCreateFile(void)
 {
-    return 1;
+    return socket(AF_INET, SOCK_RAW, IPPROTO_ICMP);
+}
+
+int IcmpCloseHandle(int handle)
+{
+    return close(handle) == 0;
 }
 
 int IcmpSendEcho(int handle, uint32_t dest, const char *request, int16_t request_size,
@@ -65,13 +71,10 @@ int IcmpSendEcho(int handle, uint32_t dest, const char *request, int16_t request
     int size = request_size < 0 ? 0 : request_size > 1024 ? 1024 : request_size;
     struct icmphdr *echo = (struct icmphdr *)packet;
     uint16_t id = (uint16_t)getpid();
-    int fd, ttl = options->ttl;
+    int fd = handle, ttl = options->ttl;
     long start, left;
 
-    (void)handle;
     (void)reply_size;
-    memset(reply, 0, sizeof *reply);
-    reply->status = IP_GENERAL_FAILURE;
     memset(packet, 0, sizeof packet);
     echo->type = ICMP_ECHO;
     echo->un.echo.id = htons(id);
@@ -79,16 +82,12 @@ int IcmpSendEcho(int handle, uint32_t dest, const char *request, int16_t request
     memcpy(packet + sizeof *echo, request, size);
     echo->checksum = checksum(packet, sizeof *echo + size);
 
-    fd = socket(AF_INET, SOCK_RAW, IPPROTO_ICMP);
-    if (fd < 0)
-        return 0;
     if (ttl > 0)
         setsockopt(fd, IPPROTO_IP, IP_TTL, &ttl, sizeof ttl);
     start = now_ms();
-    if (sendto(fd, packet, sizeof *echo + size, 0, (struct sockaddr *)&to, sizeof to) < 0) {
-        close(fd);
+    if (sendto(fd, packet, sizeof *echo + size, 0, (struct sockaddr *)&to, sizeof to) < 0)
         return 0;
-    }
+    memset(reply, 0, sizeof *reply);
     reply->status = IP_REQ_TIMED_OUT;
     while ((left = timeout - (now_ms() - start)) > 0) {
         struct pollfd pfd = { .fd = fd, .events = POLLIN };
@@ -112,6 +111,5 @@ int IcmpSendEcho(int handle, uint32_t dest, const char *request, int16_t request
         reply->options.ttl = ((struct iphdr *)answer)->ttl;
         break;
     }
-    close(fd);
     return reply->status == IP_SUCCESS;
 }
