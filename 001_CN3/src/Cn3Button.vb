@@ -120,7 +120,7 @@ Public Class Cn3Button
             Case "&HC0C0C0"
                 Return Color.DarkGray
             Case "65535"
-                Return Color.Orange
+                Return Color.Yellow
             Case "65280"   'Grønn
                 Return Color.Lime
             Case "-2147483633"   'Lyse grå

@@ -77,7 +77,8 @@ Public Class HovedForm
     End Sub
 
     Private Sub HovedForm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
-        If e.KeyCode = Keys.Enter Then
+        ' KeyDown has answered an open prompt already and hidden it.
+        If e.KeyCode = Keys.Enter And pnlInput.Visible Then
             btnOK_Click(Me, e)
         End If
     End Sub
@@ -170,8 +171,8 @@ Public Class HovedForm
         Dim errorMsg As String = ""
 
         ' With the 5000 ms tick, 12 seconds means about two ticks passed with no message, and the
-        ' socket is closed when DoSyn is set.
-        If DoSyn And LastMessage < (Date.Now - TimeSpan.FromSeconds(12)) Then
+        ' socket is closed when DoSyn is set. After an IP change there is no socket until below.
+        If DoSyn And LastMessage < (Date.Now - TimeSpan.FromSeconds(12)) And sock IsNot Nothing Then
             sock.Close()
         End If
 
@@ -574,7 +575,7 @@ Public Class HovedForm
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim val As String = txtInput.Text.Trim()
         Dim send As String = Chr(2) + "I;1;" + val + Chr(3)
-        If sock.Connected Then
+        If sock IsNot Nothing AndAlso sock.Connected Then
             sock.Send(send)
             txtInput.Text = ""
             pnlInput.Visible = False
@@ -586,7 +587,7 @@ Public Class HovedForm
     Private Sub btnAvbryt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAvbryt.Click
         Dim val As String = txtInput.Text.Trim()
         Dim send As String = Chr(2) + "I;0;" + val + Chr(3)
-        If sock.Connected Then
+        If sock IsNot Nothing AndAlso sock.Connected Then
             sock.Send(send)
             txtInput.Text = ""
             pnlInput.Visible = False
@@ -757,6 +758,7 @@ Public Class HovedForm
                 Exit For
             End If
         Next
+        If i = dictKar.Count Then kol = i - 1
 
         Dim strMsg As String = Chr(2) & "Z;" & kol & ";" & Linje & Chr(3)
         If Not sock Is Nothing Then

@@ -37,6 +37,7 @@ Public Class PingIP
 #Region "Declaration of Function Libraries"
     ' Winsock functions
     Declare Function IcmpCreateFile Lib "icmp.dll" Alias "IcmpCreateFile" () As Integer
+    Declare Function IcmpCloseHandle Lib "icmp.dll" (ByVal IcmpHandle As Integer) As Boolean
     Declare Function IcmpSendEcho Lib "ICMP" (ByVal IcmpHandle As Integer, ByVal DestAddress As UInteger, ByVal RequestData As String, ByVal requestSize As Short, ByRef RequestOptns As IP_OPTION_INFORMATION, ByRef ReplyBuffer As IP_ECHO_REPLY, ByVal ReplySize As Integer, ByVal timeout As Integer) As Boolean
 #End Region
 
@@ -66,8 +67,12 @@ Public Class PingIP
         iHandle = IcmpCreateFile()
         pIPo.TTL = 255
         Dim timeout As Short = CShort(2700)
+        ' A reply is only read when the echo answers; else this general failure stands.
+        pIPe = New IP_ECHO_REPLY
+        pIPe.Status = 11050
         'This sends the packet to the IP address
         IcmpSendEcho(iHandle, lAddress, sDataToSend, CShort(Len(sDataToSend)), pIPo, pIPe, Len(pIPe) + 8, timeout)
+        IcmpCloseHandle(iHandle)
 
         SvarTid = pIPe.RoundTripTime.ToString
         Response = DescribeResponse(pIPe.Status)

@@ -153,8 +153,8 @@ Public Class SDsocket
             iAntall = 0
         End Try
 
-        ' A read of exactly 1 byte is never delivered alone. It is held in m_callback and put in
-        ' front of the next longer read, so "A" followed by "BCD" is delivered as "ABCD". Zero
+        ' A read of exactly 1 byte is never delivered alone. It is added to m_callback and put in
+        ' front of the next longer read, so "A", "B" and "CD" are delivered as "ABCD". Zero
         ' bytes or a failed EndReceive counts as a disconnect, and no further receive is started.
         If iAntall > 1 Then 'Melding 
             m_Connected = True
@@ -178,7 +178,7 @@ Public Class SDsocket
             EnableReceiveCallback(sck)
         ElseIf iAntall = 1 Then 'Callback : 
             Dim tekst As String = ""
-            m_callback = Chr(CInt(m_buffer(0)))
+            m_callback &= Chr(CInt(m_buffer(0)))
             LoggDebug(m_callback)
 
 

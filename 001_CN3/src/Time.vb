@@ -23,8 +23,8 @@ Public Class Time
         ' Read first so the date and milliseconds carry over unchanged.
         ret = GetSystemTime(st).ToString()
 
-        ' Two hours are taken off the given hour before it is stored.
-        X = Convert.ToInt16(hHour) - 2
+        ' Two hours are taken off the given hour before it is stored, so 01 becomes 23.
+        X = (Convert.ToInt16(hHour) + 22) Mod 24
         st.wHour = Convert.ToInt16(X)
         st.wMinute = mMin
         st.wSecond = sSec

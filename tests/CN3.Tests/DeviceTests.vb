@@ -4,7 +4,7 @@ Imports System.Net.Sockets
 
 ''' <summary>
 ''' The jobs that call the handheld's DLLs (their stand-ins in stubs/native), through HovedForm or
-''' the class it uses. Only 127.0.0.1 is pinged.
+''' the class it uses. Only 127.0.0.1 is pinged; the broadcast address is refused before it is sent.
 ''' </summary>
 <Collection("Terminal")>
 Public Class DeviceTests
@@ -25,6 +25,15 @@ Public Class DeviceTests
         Assert.Equal(&H100007F, ping.pIPe.Address)
         Assert.Equal(32S, ping.pIPe.DataSize)
         Assert.NotNull(t.FoersteHead)
+        ' Each ping closes its handle, so no raw socket is left open.
+        Dim raa As Integer = File.ReadAllLines("/proc/net/raw").Length
+        For i As Integer = 1 To 10
+            ping.Ping("127.0.0.1", svar)
+        Next
+        Assert.InRange(File.ReadAllLines("/proc/net/raw").Length, raa - 1, raa + 1)
+        ' An echo that cannot go out (broadcast, never sent) fails, not the earlier reply.
+        Assert.NotEqual(0, ping.Ping("255.255.255.255", svar))
+        Assert.Equal("General failure", svar)
     End Sub
 
     <Fact>
@@ -38,6 +47,12 @@ Public Class DeviceTests
                               End Function))
         Assert.Equal({2031, 6, 24, 7, 30}, {st.wYear, st.wMonth, st.wDay, st.wHour, st.wMinute})
         Assert.InRange(st.wSecond, 15S, 25S)
+        ' An hour before two wraps to the evening before.
+        t.Send("KLOKKE;01:30:15")
+        Assert.True(t.VentTil(Function()
+                                  Time.GetSystemTime(st)
+                                  Return st.wHour = 23
+                              End Function))
     End Sub
 
     <Fact>

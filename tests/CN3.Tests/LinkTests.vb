@@ -105,6 +105,9 @@ Public Class LinkTests
         t.Send("B;&HFF0000")
         Assert.True(Tegnet(New Rectangle(0, 0, 240, 209), Color.Blue))
         Assert.Equal(Color.Blue, t.PaaSkjema(Function() t.Skjema.BackColor))
+        ' The decimal code gives the same colour as its &H form.
+        t.Send("B;65535")
+        Assert.True(Tegnet(New Rectangle(0, 0, 240, 209), Color.Yellow))
         t.Send("B;0")
         Assert.True(Tegnet(New Rectangle(0, 0, 240, 209), Color.Black))
     End Sub
@@ -155,6 +158,14 @@ Public Class LinkTests
         t.Hendelse(t.Skjema.txtInput, "OnKeyUp", New KeyEventArgs(Keys.Enter))
         Assert.Equal("I;1;hemmelig", t.Vent("I;"))
 
+        ' Enter on the form itself answers once.
+        t.Send("I;0;Tittel;Enter;def")
+        Assert.True(t.VentTil(Function() t.Skjema.pnlInput.Visible))
+        t.Hendelse(t.Skjema, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        t.Hendelse(t.Skjema, "OnKeyUp", New KeyEventArgs(Keys.Enter))
+        Assert.Equal("I;1;def", t.Vent("I;"))
+        Assert.Null(t.Vent("I;", 500))
+
         t.Send("I;0;Tittel;Avbryt?;x")
         Assert.True(t.VentTil(Function() t.Skjema.pnlInput.Visible))
         t.PaaSkjema(Sub() t.Skjema.btnAvbryt.PerformClick())
@@ -195,6 +206,9 @@ Public Class LinkTests
     Public Sub Tap_SendsColumnAndRow()
         t.Hendelse(t.Skjema.picTermVindu, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 20, 40, 0))
         Assert.Equal("Z;2;2", t.Vent("Z;"))
+        ' Right of the last column boundary is the last column.
+        t.Hendelse(t.Skjema.picTermVindu, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 230, 40, 0))
+        Assert.Equal("Z;27;2", t.Vent("Z;"))
     End Sub
 
     <Fact>
@@ -221,6 +235,13 @@ Public Class LinkTests
         t.SendRaa("0" & Chr(3) & Chr(2) & "C" & Chr(3))
 
         Assert.True(t.VentTil(Function() t.Skjema.picTermVindu.BackColor = Color.Black))
+
+        ' Bytes that come one a read are all kept until the frame is whole.
+        For Each del As String In {Chr(2), "K", ";3;Byte;;1;1;&HFF&" & Chr(3)}
+            t.SendRaa(del)
+            Thread.Sleep(200)
+        Next
+        Assert.True(t.VentTil(Function() t.Skjema.Controls.OfType(Of Cn3Button)().Any(Function(b) b.Text = "Byte")))
     End Sub
 
     <Fact>
@@ -230,6 +251,16 @@ Public Class LinkTests
             t.Send("SYN")
             Assert.Equal("SYN", t.Vent("SYN", 7000))
             Assert.NotNull(t.Vent("(frakoblet)", 25000))
+            ' A new address drops the socket while the link is silent; OK then finds no link, and
+            ' the next tick connects to the new address.
+            t.PaaSkjema(Sub()
+                            Lagre("127.0.0.2")
+                            t.Hendelse(t.Skjema.btnOK, "OnClick", EventArgs.Empty)
+                            Assert.Equal("Koblet Fra", t.Skjema.lblTilkobling.Text)
+                        End Sub)
+            Assert.True(t.VentTil(Function() t.Skjema.lblTilkobling.Text = "Ikke kontakt", 8000))
+            t.Toem()
+            Lagre("127.0.0.1")
             Assert.NotNull(t.Vent("HEAD;", 15000))
         Finally
             t.SvarSyn = True
@@ -249,16 +280,20 @@ Public Class LinkTests
         t.Send("SYN")
     End Sub
 
-    <Fact>
-    Public Sub Lagre_WritesSettingsAndReturnsToMainView()
-        File.Delete("oppsett.txt")
+    Private Sub Lagre(ByVal ip As String)
         t.PaaSkjema(Sub()
                         t.Skjema.btnOppsett.PerformClick()
-                        t.Skjema.txtIP.Text = "127.0.0.1"
+                        t.Skjema.txtIP.Text = ip
                         t.Skjema.txtPort.Text = t.Port.ToString()
                         t.Skjema.txtId.Text = Terminal.Identitet
                         t.Skjema.btnLagre.PerformClick()
                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Lagre_WritesSettingsAndReturnsToMainView()
+        File.Delete("oppsett.txt")
+        Lagre("127.0.0.1")
         Assert.Equal({"127.0.0.1", t.Port.ToString(), Terminal.Identitet}, File.ReadAllLines("oppsett.txt"))
         Assert.True(t.PaaSkjema(Function() t.Skjema.picTermVindu.Visible And Not t.Skjema.OppsettPanel.Visible))
     End Sub
