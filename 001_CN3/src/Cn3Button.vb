@@ -51,7 +51,7 @@ Public Class Cn3Button
         width = Me.ClientRectangle.Width
         height = Me.ClientRectangle.Height
         ' The frame is offset and enlarged, and the fill that follows covers its inner part.
-        g.DrawRectangle(New Pen(Color.Black), x - 2, y + 2, width + 2, height + 2)
+        g.DrawRectangle(Pens.Black, x - 2, y + 2, width + 2, height + 2)
         g.FillRectangle(brushTekst, x, y, width, height)
         font = New Font("Verdana", 8, FontStyle.Regular)
         If Me.Text.Length > 0 Then
@@ -59,7 +59,7 @@ Public Class Cn3Button
             size = g.MeasureString(Text, font)
             ' The layout box is twice the control height so a wrapped second line is laid out, but
             ' the control bounds still clip it.
-            g.DrawString(Me.Text, font, New SolidBrush(Color.Black), New RectangleF(CType(x + 1, Single), y, width, height * 2))
+            g.DrawString(Me.Text, font, Brushes.Black, New RectangleF(CType(x + 1, Single), y, width, height * 2))
             If m_WorldWrap And Me.Text.Length > 1 Then
                 BeregnTxtStr(LinjeStr1, LinjeStr2, LinjeStr3)
             End If

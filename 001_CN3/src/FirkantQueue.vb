@@ -34,6 +34,7 @@ Public Class FirkantQueue
             ' Width units scale by Owner.Width/40, so a 240 px owner gives 6 px per unit and 5
             ' units fill 30 px.
             g.FillRectangle(objBrush, objFirkant.X, objFirkant.Y, CSng(objFirkant.Width * (Owner.Width / 40)), objFirkant.Height)
+            objBrush.Dispose()
         Next
     End Sub
 

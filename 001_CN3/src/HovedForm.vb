@@ -275,9 +275,9 @@ Public Class HovedForm
             btnOK.Visible = True
             txtInput.Text = Streng
 
+            pnlInput.Visible = True
             txtInput.Focus()
             txtInput.SelectAll()
-            pnlInput.Visible = True
             pnlInput.BringToFront()
         Catch ex As Exception
             Dim strError As String = ex.Message
@@ -840,8 +840,8 @@ Public Class HovedForm
                 lblSpeed.BackColor = Color.Red
             End If
         Catch ehSSID As Exception
-            MessageBox.Show(ehSSID.Message, "Hent SSID")
             timerStatus.Enabled = False
+            MessageBox.Show(ehSSID.Message, "Hent SSID")
         End Try
 
         Try
@@ -855,8 +855,8 @@ Public Class HovedForm
             End If
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Hent MAC")
             timerStatus.Enabled = False
+            MessageBox.Show(ex.Message, "Hent MAC")
         End Try
 
         Try
@@ -887,8 +887,8 @@ Public Class HovedForm
             End If
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message, "Hent IP")
             timerStatus.Enabled = False
+            MessageBox.Show(ex.Message, "Hent IP")
         End Try
 
     End Sub
@@ -937,7 +937,7 @@ Public Class HovedForm
         If e.KeyCode = Keys.Enter Then
             Dim val As String = txtXinputBox.Text.Trim()
             Dim send As String = Chr(2) + "X;" + val + Chr(3)
-            If sock.Connected Then
+            If sock IsNot Nothing AndAlso sock.Connected Then
                 sock.Send(send)
                 txtXinputBox.Text = ""
                 pnlTekstboks.Visible = False

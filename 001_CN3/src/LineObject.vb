@@ -147,6 +147,7 @@ Public Class LinjeQueue
         For Each linje As LineObject In Me
             Dim p As New Pen(linje.Farge)
             g.DrawLine(p, linje.X1, linje.Y1, linje.X2, linje.Y2)
+            p.Dispose()
 
         Next
     End Sub

@@ -70,6 +70,7 @@ Public Class SDsocket
                 m_Connected = False
 
             Else
+                If m_Socket IsNot Nothing Then m_Socket.Close()
                 m_Socket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
                 Dim iep As New IPEndPoint(m_IPAddress, m_Port)
@@ -103,12 +104,15 @@ Public Class SDsocket
     End Sub
 
     ''' <summary>
-    ''' The label changes to disconnected only when Shutdown and Close both succeed.
+    ''' The socket is closed even when Shutdown fails, as it does on a socket that is not connected.
     ''' </summary>
     Public Sub Close()
         Try
             Dim s As Socket = m_Socket
-            s.Shutdown(SocketShutdown.Both)
+            Try
+                s.Shutdown(SocketShutdown.Both)
+            Catch ex As SocketException
+            End Try
             s.Close()
             m_tekst = "Koblet Fra"
             m_color = Color.Red

@@ -42,7 +42,9 @@ Public Class TekstQueue
         Dim locY As Double = DictLinjer(y)
         Dim locX As Double = dictKar(x)
 
-        g.DrawString(text, font, New SolidBrush(color), CSng(locX), CSng(locY))
+        Using brush As New SolidBrush(color)
+            g.DrawString(text, font, brush, CSng(locX), CSng(locY))
+        End Using
     End Sub
     Private Sub DrawCenteredText(ByVal g As Graphics, ByVal font As Font, ByVal color As Color, ByVal text As String, ByVal y As Integer)
         If String.IsNullOrEmpty(text) Then Exit Sub
@@ -56,7 +58,9 @@ Public Class TekstQueue
             locX = 0
         End If
 
-        g.DrawString(text, font, New SolidBrush(color), CSng(locX), CSng(locY))
+        Using brush As New SolidBrush(color)
+            g.DrawString(text, font, brush, CSng(locX), CSng(locY))
+        End Using
     End Sub
     Sub SkrivTekstTilSkjerm(ByVal g As Graphics)
         Const haug As Integer = 22
@@ -121,6 +125,8 @@ Public Class TekstQueue
 
         Catch ex As Exception
         End Try
+        font.Dispose()
+        fontList.Dispose()
     End Sub
 
 End Class

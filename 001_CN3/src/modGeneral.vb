@@ -70,10 +70,10 @@ Module modGeneral
 
         HovedForm.pnlTekstboks.Location = New Point(x, y)
 
-        HovedForm.txtXinputBox.Focus()
         HovedForm.txtXinputBox.Visible = True
 
         HovedForm.pnlTekstboks.Visible = True
+        HovedForm.txtXinputBox.Focus()
     End Sub
 
     Public Sub VisInputBoks(ByVal arr As String())
@@ -95,8 +95,8 @@ Module modGeneral
             HovedForm.txtMelding.Text = InfoTekst
             HovedForm.btnAvbryt.Visible = True
             HovedForm.btnOK.Visible = True
-            HovedForm.txtInput.Focus()
             HovedForm.pnlInput.Visible = True
+            HovedForm.txtInput.Focus()
         Catch ex As Exception
             Dim msg As String = ex.Message
         End Try
@@ -132,15 +132,13 @@ Module modGeneral
     Public Function CheckIfStringIsIPadress(ByVal strIP As String) As Boolean
         Dim i As Integer
         Dim deler() As String
-        Dim tegn As Char
         Try
             If strIP.EndsWith(".") = False Then
                 deler = strIP.Split(New Char() {"."c})
                 If deler.Length = 4 Then
                     CheckIfStringIsIPadress = True
                     For i = 0 To deler.Length - 1
-                        tegn = CChar(deler(i))
-                        If Char.IsNumber(tegn) = False Then
+                        If Not Byte.TryParse(deler(i), Globalization.NumberStyles.None, Nothing, Nothing) Then
                             Return False
                         End If
                     Next
