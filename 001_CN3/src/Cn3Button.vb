@@ -55,11 +55,9 @@ Public Class Cn3Button
         g.FillRectangle(brushTekst, x, y, width, height)
         font = New Font("Verdana", 8, FontStyle.Regular)
         If Me.Text.Length > 0 Then
-            Dim size As SizeF
-            size = g.MeasureString(Text, font)
             ' The layout box is twice the control height so a wrapped second line is laid out, but
             ' the control bounds still clip it.
-            g.DrawString(Me.Text, font, Brushes.Black, New RectangleF(CType(x + 1, Single), y, width, height * 2))
+            g.DrawString(Me.Text, font, Brushes.Black, New RectangleF(x + 1, y, width, height * 2))
             If m_WorldWrap And Me.Text.Length > 1 Then
                 BeregnTxtStr(LinjeStr1, LinjeStr2, LinjeStr3)
             End If

@@ -24,9 +24,7 @@ Public Class FirkantQueue
         End Try
     End Sub
     Public Sub TegnFirkant(ByVal g As Graphics)
-        Dim Queue1Length As Integer
         Dim objBrush As SolidBrush
-        Queue1Length = Count
         Dim objFirkant As Firkant
         ' Iterating does not dequeue, so the shapes stay for later repaints.
         For Each objFirkant In Me

@@ -148,7 +148,7 @@ Public Class HovedForm
                 ' change drops the socket, and it is set to Nothing so the next tmrTilkoblet tick
                 ' builds a new one. A new port or identity is used only on the next new
                 ' connection.
-                Dim ipOld As Object = strIP
+                Dim ipOld As String = strIP
                 HentOppsett()
                 VisHovedBilde()
                 If ipOld <> strIP Then
@@ -467,11 +467,11 @@ Public Class HovedForm
     ''' Guid.Empty.
     ''' </summary>
     Private Sub SendHeader()
-        Dim sessionText As Object = String.Empty
+        Dim sessionText As String = String.Empty
         If SessionId <> Guid.Empty Then
             sessionText = SessionId.ToString()
         End If
-        Dim data As Object = Chr(2) & "HEAD;" & Identity & ";" & sessionText & Chr(3)
+        Dim data As String = Chr(2) & "HEAD;" & Identity & ";" & sessionText & Chr(3)
         sock.Send(data)
     End Sub
 

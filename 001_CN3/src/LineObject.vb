@@ -143,7 +143,6 @@ Public Class LinjeQueue
     End Sub
 
     Public Sub TegnLinje(ByVal g As Graphics)
-        Dim ant As Integer = Count
         For Each linje As LineObject In Me
             Dim p As New Pen(linje.Farge)
             g.DrawLine(p, linje.X1, linje.Y1, linje.X2, linje.Y2)

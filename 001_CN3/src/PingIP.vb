@@ -66,7 +66,7 @@ Public Class PingIP
         lAddress = ConvertIPtoLong(IP)
         iHandle = IcmpCreateFile()
         pIPo.TTL = 255
-        Dim timeout As Short = CShort(2700)
+        Dim timeout As Short = 2700
         ' A reply is only read when the echo answers; else this general failure stands.
         pIPe = New IP_ECHO_REPLY
         pIPe.Status = 11050

@@ -148,9 +148,6 @@ Public Class SDsocket
     Private Sub OnReceivedData(ByVal ar As IAsyncResult)
         Dim iAntall As Integer
         Dim sck As Socket = DirectCast(ar.AsyncState, Socket)
-        If ar.IsCompleted = False Then
-            Dim ss As String = "ikke ferdig"
-        End If
         Try
             iAntall = sck.EndReceive(ar)
         Catch ex As Exception
@@ -167,9 +164,8 @@ Public Class SDsocket
             m_color = Color.Lime
             m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
 
-            Dim msg As String = ""
             ' Received bytes are decoded with Encoding.Default, while Send encodes with ASCII.
-            msg = Encoding.Default.GetString(m_buffer, 0, iAntall)
+            Dim msg As String = Encoding.Default.GetString(m_buffer, 0, iAntall)
 
             LoggDebug(m_callback + msg)
 
@@ -181,8 +177,7 @@ Public Class SDsocket
 
             EnableReceiveCallback(sck)
         ElseIf iAntall = 1 Then 'Callback : 
-            Dim tekst As String = ""
-            m_callback &= Chr(CInt(m_buffer(0)))
+            m_callback &= Chr(m_buffer(0))
             LoggDebug(m_callback)
 
 

@@ -45,7 +45,7 @@ Public Class TekstObject
         Dim tFontName As String = m_Arr(2)
 
         ' The style number is used as FontStyle flags: 1 bold, 2 italic, 3 bold and italic.
-        m_Font = New Font(tFontName, CType(m_FontSize, Single), CType(CInt(m_Arr(4)), FontStyle))
+        m_Font = New Font(tFontName, m_FontSize, CType(CInt(m_Arr(4)), FontStyle))
 
         ' Only a ninth element sets wrapping; otherwise WrapText stays False.
         If m_Arr.Length >= 9 Then

@@ -63,26 +63,11 @@ Public Class TekstQueue
         End Using
     End Sub
     Sub SkrivTekstTilSkjerm(ByVal g As Graphics)
-        Const haug As Integer = 22
-        Dim bredde As Double
-        Dim font As Font
-        Dim fontList As Font
-        Dim strTekst As String
-        Dim felt As String
-        Dim locX As Double
-        Dim locY As Double
-
-        font = New Font("Courier New", 10, FontStyle.Regular)
-        fontList = New Font("Microsoft Sans Serif", 10, FontStyle.Regular)
-        strTekst = ""
-
         Try
-            Dim tekstNo As Integer = Me.Count
             Dim t As Integer
 
             ' Any exception stops drawing the remaining entries without being reported.
             For Each tobj As TekstObject In Me
-                strTekst = "sD"
                 Dim lines As New List(Of String)(tobj.Tekst.Split("\"c))
 
                 t = 0
@@ -125,8 +110,6 @@ Public Class TekstQueue
 
         Catch ex As Exception
         End Try
-        font.Dispose()
-        fontList.Dispose()
     End Sub
 
 End Class

@@ -16,16 +16,13 @@ Public Class Time
 
     Public Sub SetTime(ByVal hHour As Int16, ByVal mMin As Int16, ByVal sSec As Int16)
 
-        Dim X As Integer
         Dim st As New SYSTEMTIME    'Declare st to be a SYSTEMTIME vaiable
-        Dim ret As String
 
         ' Read first so the date and milliseconds carry over unchanged.
-        ret = GetSystemTime(st).ToString()
+        GetSystemTime(st)
 
         ' Two hours are taken off the given hour before it is stored, so 01 becomes 23.
-        X = (Convert.ToInt16(hHour) + 22) Mod 24
-        st.wHour = Convert.ToInt16(X)
+        st.wHour = (hHour + 22) Mod 24
         st.wMinute = mMin
         st.wSecond = sSec
         SetSystemTime(st)
@@ -36,9 +33,8 @@ Public Class Time
     Public Sub SetDate(ByVal dDag As Int16, ByVal mMnd As Int16, ByVal aAr As Int16)
 
         Dim st As New SYSTEMTIME
-        Dim ret As String
         ' The current time of day is kept; only day, month and year change.
-        ret = GetSystemTime(st).ToString()
+        GetSystemTime(st)
 
         st.wDay = dDag
         st.wMonth = mMnd
