@@ -6,7 +6,7 @@ Public Class Cn3Button
     Inherits System.Windows.Forms.Control
 
     Private m_BackColor As Color
-    Private m_WorldWrap As Boolean
+    Private m_WordWrap As Boolean
 
     ''' <summary>
     ''' Painting reads only this field, and setting it does not itself trigger a repaint.
@@ -20,12 +20,12 @@ Public Class Cn3Button
         End Set
     End Property
 
-    Public Property WorldWrap() As Boolean
+    Public Property WordWrap() As Boolean
         Get
-            Return m_WorldWrap
+            Return m_WordWrap
         End Get
         Set(ByVal Value As Boolean)
-            m_WorldWrap = Value
+            m_WordWrap = Value
         End Set
     End Property
 
@@ -41,28 +41,28 @@ Public Class Cn3Button
         Dim width As Integer
         Dim x, y As Integer
         Dim font As Font
-        Dim brushTekst As Brush
+        Dim brushFyll As Brush
         Dim LinjeStr1 As String = ""
         Dim LinjeStr2 As String = ""
         Dim LinjeStr3 As String = ""
-        brushTekst = New SolidBrush(BackColor)
+        brushFyll = New SolidBrush(BackColor)
         y = Me.ClientRectangle.Top
         x = Me.ClientRectangle.Left
         width = Me.ClientRectangle.Width
         height = Me.ClientRectangle.Height
         ' The frame is offset and enlarged, and the fill that follows covers its inner part.
         g.DrawRectangle(Pens.Black, x - 2, y + 2, width + 2, height + 2)
-        g.FillRectangle(brushTekst, x, y, width, height)
+        g.FillRectangle(brushFyll, x, y, width, height)
         font = New Font("Verdana", 8, FontStyle.Regular)
         If Me.Text.Length > 0 Then
             ' The layout box is twice the control height so a wrapped second line is laid out, but
             ' the control bounds still clip it.
             g.DrawString(Me.Text, font, Brushes.Black, New RectangleF(x + 1, y, width, height * 2))
-            If m_WorldWrap And Me.Text.Length > 1 Then
+            If m_WordWrap And Me.Text.Length > 1 Then
                 BeregnTxtStr(LinjeStr1, LinjeStr2, LinjeStr3)
             End If
         End If
-        brushTekst.Dispose()
+        brushFyll.Dispose()
         font.Dispose()
     End Sub
     Private Sub BeregnTxtStr(ByRef str1 As String, ByRef str2 As String, ByRef str3 As String)

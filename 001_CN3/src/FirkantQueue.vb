@@ -17,8 +17,8 @@ Public Class FirkantQueue
 
         ' A row that fails to build a Firkant is caught and never enqueued.
         Try
-            Dim objArrayList As Firkant = New Firkant(strArray)
-            Enqueue(objArrayList)
+            Dim objFirkant As Firkant = New Firkant(strArray)
+            Enqueue(objFirkant)
         Catch exp As Exception
             Dim strMessage As String = exp.Message
         End Try

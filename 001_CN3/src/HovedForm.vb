@@ -222,18 +222,18 @@ Public Class HovedForm
         ' A missing or non-numeric field skips its step and the rest still run.
         On Error Resume Next
 
-        Dim strX As String = args.strArray(1)
-        Dim strY As String = args.strArray(2)
+        Dim strWidth As String = args.strArray(1)
+        Dim strHeight As String = args.strArray(2)
         Dim nX As Integer = args.strArray(3)
         Dim nY As Integer = args.strArray(4)
         nX = dictKar(CInt(nX / 130))
         nY = DictLinjer(CInt(nY / Me.Width))
 
-        strX = dictKar(CInt(strX / 130))
-        strY = DictLinjer(CInt(strY / Me.Width))
+        strWidth = dictKar(CInt(strWidth / 130))
+        strHeight = DictLinjer(CInt(strHeight / Me.Width))
 
         pnlTekstboks.Location = New Point(nX, nY)
-        txtXinputBox.Size = New System.Drawing.Size(strX, strY)
+        txtXinputBox.Size = New System.Drawing.Size(strWidth, strHeight)
         pnlTekstboks.Visible = True
         txtXinputBox.Visible = True
         pnlInput.BringToFront()
@@ -309,34 +309,34 @@ Public Class HovedForm
         button.Width = (Me.Width - 8) / 5
         button.Left = button.Width * index + index * 2
         button.Top = picTermVindu.Top + picTermVindu.Height
-        button.WorldWrap = True
+        button.WordWrap = True
         button.Font = New Font("Arial Narrow", 8, FontStyle.Regular)
         button.BringToFront()
         Me.Controls.Add(button)
     End Sub
 
     ''' <summary>
-    ''' Field 1 picks button 0–4, field 2 is the encoded label and field 6 is the colour. Fields 4
-    ''' and 5 are "1"/"0" flags, and any other value leaves the flag False. An index outside 0–4
-    ''' changes nothing.
+    ''' Field 1 picks button 0–4, field 2 is the encoded label and field 6 is the colour. Field 4
+    ''' shows the button and field 5 enables it; both are "1"/"0" flags, and any other value leaves
+    ''' the flag False. An index outside 0–4 changes nothing.
     ''' </summary>
     Private Sub SettFunksjonsknapp()
         Dim Streng As String = Utils.Decode(args.strArray(2))
-        Dim enabled As Boolean
         Dim visible As Boolean
-        Dim btaStr As String = args.strArray(4)
+        Dim enabled As Boolean
+        Dim vis As String = args.strArray(4)
         Dim ena As String = args.strArray(5)
         Dim colorstr As String = args.strArray(6)
-        If CInt(btaStr) = 1 Then
-            enabled = True
-        ElseIf CInt(btaStr) = 0 Then
-            enabled = False
+        If CInt(vis) = 1 Then
+            visible = True
+        ElseIf CInt(vis) = 0 Then
+            visible = False
         End If
 
         If CInt(ena) = 1 Then
-            visible = True
+            enabled = True
         ElseIf CInt(ena) = 0 Then
-            visible = False
+            enabled = False
         End If
 
         ' Every '?' in a label shows as 'å', so a label cannot show a literal question mark.
@@ -345,23 +345,23 @@ Public Class HovedForm
             Case 0
                 Button1.BackColor = Cn3Button.GetColor(colorstr)
                 Button1.Text = Streng
-                SetupButton(Button1, enabled, visible)
+                SetupButton(Button1, visible, enabled)
             Case 1
                 Button2.BackColor = Cn3Button.GetColor(colorstr)
                 Button2.Text = Streng
-                SetupButton(Button2, enabled, visible)
+                SetupButton(Button2, visible, enabled)
             Case 2
                 Button3.BackColor = Cn3Button.GetColor(colorstr)
                 Button3.Text = Streng
-                SetupButton(Button3, enabled, visible)
+                SetupButton(Button3, visible, enabled)
             Case 3
                 Button4.BackColor = Cn3Button.GetColor(colorstr)
                 Button4.Text = Streng
-                SetupButton(Button4, enabled, visible)
+                SetupButton(Button4, visible, enabled)
             Case 4
                 Button5.BackColor = Cn3Button.GetColor(colorstr)
                 Button5.Text = Streng
-                SetupButton(Button5, enabled, visible)
+                SetupButton(Button5, visible, enabled)
         End Select
     End Sub
 
@@ -412,17 +412,17 @@ Public Class HovedForm
     Private Sub SettKlokke(ByVal Arr() As String)
         Dim Streng As String = Arr(1)
         Dim Arr1() As String
-        Dim i As UInt16
-        Dim j As UInt16
-        Dim k As UInt16
+        Dim hHour As UInt16
+        Dim mMin As UInt16
+        Dim sSec As UInt16
         Try
             Arr1 = Streng.Split(":"c)
             ' The CInt round trip turns an hour such as " 07" into "7" before conversion.
             Arr1(0) = CInt(Arr1(0))
-            i = Convert.ToUInt16(Arr1(0))
-            j = Convert.ToUInt16(Arr1(1))
-            k = Convert.ToUInt16(Arr1(2))
-            SettDatoKlokke.SetTime(i, j, k)
+            hHour = Convert.ToUInt16(Arr1(0))
+            mMin = Convert.ToUInt16(Arr1(1))
+            sSec = Convert.ToUInt16(Arr1(2))
+            SettDatoKlokke.SetTime(hHour, mMin, sSec)
         Catch ex As Exception
             Dim strError As String = ex.Message
         End Try
@@ -433,17 +433,17 @@ Public Class HovedForm
     ''' the date unchanged.
     ''' </summary>
     Private Sub SetDato(ByVal Arr() As String)
-        Dim i As UInt16
-        Dim j As UInt16
-        Dim k As UInt16
+        Dim aAr As UInt16
+        Dim dDag As UInt16
+        Dim mMnd As UInt16
         Dim Streng As String = Arr(1)
         Dim Arr1() As String
         Try
             Arr1 = Streng.Split("."c)
-            j = Convert.ToUInt16(Arr1(0))
-            k = Convert.ToUInt16(Arr1(1))
-            i = Convert.ToUInt16(Arr1(2))
-            SettDatoKlokke.SetDate(j, k, i)
+            dDag = Convert.ToUInt16(Arr1(0))
+            mMnd = Convert.ToUInt16(Arr1(1))
+            aAr = Convert.ToUInt16(Arr1(2))
+            SettDatoKlokke.SetDate(dDag, mMnd, aAr)
         Catch ex As Exception
         End Try
     End Sub

@@ -17,7 +17,7 @@ Public Class SDsocket
     Private m_IPAddress As IPAddress
     Private m_tekst As String
     Private m_color As Color
-    Private m_TextBox As Label
+    Private m_Label As Label
 
     Private m_buffer As Byte()
     Private m_Connected As Boolean
@@ -44,7 +44,7 @@ Public Class SDsocket
         Try
             m_IPAddress = IPAddress.Parse(IP)
             m_Port = Port
-            m_TextBox = lbl
+            m_Label = lbl
             m_Socket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
             m_Antallsck += 1
@@ -78,7 +78,7 @@ Public Class SDsocket
                 Dim ac As New AsyncCallback(AddressOf OnConnect)
 
                 m_Socket.BeginConnect(iep, ac, m_Socket)
-                m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
+                m_Label.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
             End If
 
         Catch ex As Exception
@@ -116,7 +116,7 @@ Public Class SDsocket
             s.Close()
             m_tekst = "Koblet Fra"
             m_color = Color.Red
-            m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
+            m_Label.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
 
         Catch ex As Exception
             'Forventes pga shutdown.... 
@@ -162,7 +162,7 @@ Public Class SDsocket
 
             m_tekst = "Tilkoblet"
             m_color = Color.Lime
-            m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
+            m_Label.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
 
             ' Received bytes are decoded with Encoding.Default, while Send encodes with ASCII.
             Dim msg As String = Encoding.Default.GetString(m_buffer, 0, iAntall)
@@ -195,7 +195,7 @@ Public Class SDsocket
 
             m_tekst = "Koblet Fra"
             m_color = Color.Red
-            m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
+            m_Label.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
         End If
     End Sub
 
@@ -214,7 +214,7 @@ Public Class SDsocket
             Else
                 m_tekst = "Ikke kontakt"
                 m_color = Color.Red
-                m_TextBox.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
+                m_Label.Invoke(New HovedForm.UpdateTextCallback(AddressOf UpdateText))
                 RaiseEvent OnDisConnected(Me)
             End If
         Catch ex As Exception
@@ -227,8 +227,8 @@ Public Class SDsocket
     ''' Must run on the Label's thread, so it is only called through Invoke.
     ''' </summary>
     Private Sub UpdateText()
-        m_TextBox.Text = m_tekst
-        m_TextBox.BackColor = m_color
+        m_Label.Text = m_tekst
+        m_Label.BackColor = m_color
     End Sub
 
 #End Region
