@@ -821,12 +821,12 @@ Public Class HovedForm
         Dim sb As New StringBuilder(64)
 
         Try
-            If 0 = Intermec80211API.GetSSID(sb) Then
+            If Intermec80211API.ERROR_SUCCESS = Intermec80211API.GetSSID(sb) Then
                 strSSID = sb.ToString()
                 lblSSID.Text = strSSID
                 lblSSID.BackColor = Color.Lime
                 ' Also fetch the Link Speed
-                If 0 = Intermec80211API.GetLinkSpeed(nLinkSpeed) Then
+                If Intermec80211API.ERROR_SUCCESS = Intermec80211API.GetLinkSpeed(nLinkSpeed) Then
                     lblSpeed.Text = nLinkSpeed.ToString() + "Mbps"
                     lblSpeed.BackColor = Color.Lime
                 Else
@@ -845,7 +845,7 @@ Public Class HovedForm
         End Try
 
         Try
-            If 0 = Intermec80211API.GetMac(sb) Then
+            If Intermec80211API.ERROR_SUCCESS = Intermec80211API.GetMac(sb) Then
                 strMAC = sb.ToString()
                 lblMAC.Text = strMAC
                 lblMAC.BackColor = Color.Lime
@@ -860,7 +860,7 @@ Public Class HovedForm
         End Try
 
         Try
-            If 0 = Intermec80211API.GetRadioIpAddress(sb) Then
+            If Intermec80211API.ERROR_SUCCESS = Intermec80211API.GetRadioIpAddress(sb) Then
                 lblIPinfo.Text = sb.ToString().Trim()
                 If sb.ToString().IndexOf("Disabled") > 0 Then
                     btnRenewIP.Enabled = False
