@@ -59,9 +59,6 @@ Module modGeneral
 
     Public Sub VisInputTekstBoks(ByVal Arr() As String)
         On Error Resume Next
-        Dim id As String
-        Dim overskrift As String = Arr(1)
-        Dim ButtonText As String = Arr(2)
 
         'Transformer til skjermkoordinat : 
         Dim x As Integer = dictKar(CInt(Arr(3)))
